@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeFile="debugadsyncdata.aspx.vb" Inherits="admin_securitygroups_debugadsyncdata" ValidateRequest="true" ViewStateEncryptionMode="Always" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="debugadsyncdata.aspx.vb" Inherits="admin_securitygroups_debugadsyncdata" ValidateRequest="true" ViewStateEncryptionMode="Always" %>
 
 
 <!DOCTYPE html>
