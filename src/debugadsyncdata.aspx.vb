@@ -26,22 +26,23 @@ Public Class admin_securitygroups_debugadsyncdata
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
+        Common.QuerySessionStatus(Page.Request.Url.AbsolutePath)
+
+        If Request.QueryString("NavFrom") = "PasswordReset" Then
+            If SecurityAdmin.QueryIfSecurityAdminRole("PR Security Groups") = False Then
+                Response.Redirect("/error/nonsecurityadmin.aspx", True)
+            End If
+        Else
+            If SecurityAdmin.QueryIfSecurityAdminRole("PS Security Groups") = False Then
+                Response.Redirect("/error/nonsecurityadmin.aspx", True)
+            End If
+        End If
+
         If Not Page.IsPostBack Then
 
-            Common.QuerySessionStatus(Page.Request.Url.AbsolutePath)
             litHead.Text = Environment.NewLine & Common.ReturnCSSStyling()
 
             GridSetting.LoadGridSettings("DebugADSync", Session("ScreenResolution"), RadGrid1)
-
-            If Request.QueryString("NavFrom") = "PasswordReset" Then
-                If SecurityAdmin.QueryIfSecurityAdminRole("PR Security Groups") = False Then
-                    Response.Redirect("/error/nonsecurityadmin.aspx", True)
-                End If
-            Else
-                If SecurityAdmin.QueryIfSecurityAdminRole("PS Security Groups") = False Then
-                    Response.Redirect("/error/nonsecurityadmin.aspx", True)
-                End If
-            End If
 
             EnableADSyncDebug.SelectedValue = Session("EnableADSyncDebug")
 

@@ -79,11 +79,13 @@ Public Class DebugADSyncDataTests
     <Fact>
     Public Sub UserWithoutTheRoleIsSentAway()
         Browser.Sql("DELETE FROM SecurityAdmins WHERE Role = 'PR Security Groups'")
-        User.Open(Screen)
-        Assert.Equal(HttpStatusCode.OK, User.Response.StatusCode)
         User.Open(Screen & "?NavFrom=PasswordReset")
         Assert.Equal("/error/nonsecurityadmin.aspx", User.Response.Headers.Location.OriginalString)
+        User.Open(Screen)
+        Assert.Equal(HttpStatusCode.OK, User.Response.StatusCode)
         Browser.Sql("DELETE FROM SecurityAdmins")
+        User.Post("PurgeButton")
+        Assert.Equal("25", Browser.Sql("SELECT COUNT(*) FROM ADSyncDebug"))
         User.Open(Screen)
         Assert.Contains("not a Security Administrator", User.Open(User.Response.Headers.Location.OriginalString))
     End Sub
