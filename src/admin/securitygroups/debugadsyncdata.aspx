@@ -138,7 +138,7 @@
                     <ItemTemplate>
             <asp:Image runat="server" ID="InformationImage" ApplyStyleSheetSkin="true" BorderWidth="0" ImageUrl="~/images/event-information.png" Style="width: 16px; height: 16px; margin-bottom: -3px;" Visible='<%#iif(Eval("EventType") = "Information", "True", "False")%>' />
             <asp:Image runat="server" ID="ErrorImage" ApplyStyleSheetSkin="true" BorderWidth="0" ImageUrl="~/images/event-error.png" Style="width: 16px; height: 16px; margin-bottom: -3px;" Visible='<%#iif(Eval("EventType") = "Error", "True", "False")%>'  />
-            <asp:Image runat="server" ID="ImaWarningImage" ApplyStyleSheetSkin="true" BorderWidth="0" ImageUrl="~/images/event-warning.png" Style="width: 16px; height: 16px; margin-bottom: -3px;" Visible='<%#iif(Eval("EventType") = "Warning", "True", "False")%>'  />
+            <asp:Image runat="server" ID="WarningImage" ApplyStyleSheetSkin="true" BorderWidth="0" ImageUrl="~/images/event-warning.png" Style="width: 16px; height: 16px; margin-bottom: -3px;" Visible='<%#iif(Eval("EventType") = "Warning", "True", "False")%>'  />
             <%#HttpUtility.HtmlEncode(Eval("EventType").ToString())%>
         </ItemTemplate>
                     <ItemStyle />
