@@ -79,7 +79,7 @@ Public Class admin_securitygroups_debugadsyncdata
 
         Dim strJS As String
         strJS = "displayPopupMessage('Grid Settings Successfully Saved.');"
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", strJS.ToString, True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", strJS, True)
 
     End Sub
 
